@@ -1,0 +1,103 @@
+Option Strict On
+Option Explicit On
+
+
+Namespace My.Resources
+    
+    '''<summary>
+    '''  A strongly-typed resource class, for looking up localized strings, etc.
+    '''</summary>
+    <Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.Resources.Tools.StronglyTypedResourceBuilder", "4.0.0.0"), _
+     Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
+     Global.Microsoft.VisualBasic.HideModuleNameAttribute()> _
+    Friend Module Resources
+
+        Private resourceMan As Global.System.Resources.ResourceManager
+
+        Private resourceCulture As Global.System.Globalization.CultureInfo
+
+        '''<summary>
+        '''  Returns the cached ResourceManager instance used by this class.
+        '''</summary>
+        <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)> _
+        Friend ReadOnly Property ResourceManager() As Global.System.Resources.ResourceManager
+            Get
+                If Object.ReferenceEquals(resourceMan, Nothing) Then
+                    Dim temp As Global.System.Resources.ResourceManager = New Global.System.Resources.ResourceManager("DalnoZo.Radical.P3DEditor.Resources", GetType(Resources).Assembly)
+                    resourceMan = temp
+                End If
+                Return resourceMan
+            End Get
+        End Property
+
+        '''<summary>
+        '''  Overrides the current thread's CurrentUICulture property for all
+        '''  resource lookups using this strongly typed resource class.
+        '''</summary>
+        <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)> _
+        Friend Property Culture() As Global.System.Globalization.CultureInfo
+            Get
+                Return resourceCulture
+            End Get
+            Set(ByVal value As Global.System.Globalization.CultureInfo)
+                resourceCulture = value
+            End Set
+        End Property
+
+        Friend ReadOnly Property Cursor_1() As Byte()
+            Get
+                Dim obj As Object = ResourceManager.GetObject("Cursor_1", resourceCulture)
+                Return CType(obj, Byte())
+            End Get
+        End Property
+
+        Friend ReadOnly Property Cursor_5() As Byte()
+            Get
+                Dim obj As Object = ResourceManager.GetObject("Cursor_5", resourceCulture)
+                Return CType(obj, Byte())
+            End Get
+        End Property
+
+        Friend ReadOnly Property Grid() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("Grid", resourceCulture)
+                Return CType(obj, System.Drawing.Bitmap)
+            End Get
+        End Property
+
+        Friend ReadOnly Property DalnoZo() As Byte()
+            Get
+                Dim obj As Object = ResourceManager.GetObject("DalnoZo", resourceCulture)
+                Return CType(obj, Byte())
+            End Get
+        End Property
+
+        Friend ReadOnly Property DalnoZo_Radical() As Byte()
+            Get
+                Dim obj As Object = ResourceManager.GetObject("DalnoZo_Radical", resourceCulture)
+                Return CType(obj, Byte())
+            End Get
+        End Property
+
+        Friend ReadOnly Property Microsoft_DirectX() As Byte()
+            Get
+                Dim obj As Object = ResourceManager.GetObject("Microsoft_DirectX", resourceCulture)
+                Return CType(obj, Byte())
+            End Get
+        End Property
+
+        Friend ReadOnly Property Microsoft_DirectX_Direct3D() As Byte()
+            Get
+                Dim obj As Object = ResourceManager.GetObject("Microsoft_DirectX_Direct3D", resourceCulture)
+                Return CType(obj, Byte())
+            End Get
+        End Property
+
+        Friend ReadOnly Property SimpsonsFixed() As System.Drawing.Icon
+            Get
+                Dim obj As Object = ResourceManager.GetObject("SimpsonsFixed", resourceCulture)
+                Return CType(obj, System.Drawing.Icon)
+            End Get
+        End Property
+    End Module
+End Namespace
