@@ -20,13 +20,13 @@ Partial Friend NotInheritable Class P3D
                     If child.IsType(Chunk._Identifier.FrontendLanguage, GetType(FrontendLanguageChunk)) Then
                         Dim chunc As FrontendLanguageChunk = DirectCast(child, FrontendLanguageChunk)
                         Select Case chunc.Language
-                            Case P3DEditor.P3D.FrontendLanguageChunk._Language.English
+                            Case FrontendLanguageChunk._Language.English
                                 str &= "E"
-                            Case P3DEditor.P3D.FrontendLanguageChunk._Language.French
+                            Case FrontendLanguageChunk._Language.French
                                 str &= "F"
-                            Case P3DEditor.P3D.FrontendLanguageChunk._Language.German
+                            Case FrontendLanguageChunk._Language.German
                                 str &= "G"
-                            Case P3DEditor.P3D.FrontendLanguageChunk._Language.Italian
+                            Case FrontendLanguageChunk._Language.Italian
                                 str &= "I"
                             Case Else
                                 str &= "S"

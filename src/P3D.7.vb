@@ -8,10 +8,6 @@ Partial Friend NotInheritable Class P3D
             TriangleList = 0
             TriangleStrip = 1
         End Enum
-        <System.ComponentModel.Description("Shader Name")> _
-        Public ShaderName As String
-        <System.ComponentModel.Description("Primitive Type")> _
-        Public PrimitiveType As _PrimitiveType
 
         ''' <summary>
         ''' Derived from the child chunks each time it is read, not stored. WriteHeader writes this
@@ -132,7 +128,7 @@ Partial Friend NotInheritable Class P3D
             End If
         End Sub
 
-        Public Sub ConvertToOBJ(ByVal OBJ As Model, ByVal Groups() As String)
+        Public Sub ConvertToOBJ(ByVal OBJ As Model, ByVal ParamArray Groups() As String)
             ' These counts are taken before anything is added, so this group's local indices are
             ' offset past entries already in the model from earlier groups. OBJ indices start at
             ' 1, so with 100 positions already present, local index 0 becomes OBJ index 101.
@@ -691,7 +687,7 @@ Partial Friend NotInheritable Class P3D
             Next
         End Sub
 
-        Public Sub ConvertToOBJ(ByVal OBJ As Model, ByVal Groups() As String)
+        Public Sub ConvertToOBJ(ByVal OBJ As Model, ByVal ParamArray Groups() As String)
             '!!!THIS IS AN UNGODLY HACK. DO NOT HOLD IT AGAINST ME!!!
             Dim BaseVertexCount As Integer = OBJ.VertexPositions.Count
             Dim BaseNormalCount As Integer = OBJ.VertexNormals.Count

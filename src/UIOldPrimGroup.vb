@@ -76,7 +76,7 @@ Friend Class UIOldPrimGroup
                     i += 1
                 End If
             End While
-            LoadedChunk.LoadFromOBJ(OBJ)
+            LoadedChunk.LoadFromOBJ(OBJ, False, Nothing)
             GetPure3DEditor.ReloadChildren(LoadedChunk)
             UpdatePreview()
         End If

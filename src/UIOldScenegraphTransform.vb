@@ -35,7 +35,7 @@ Friend Class UIOldScenegraphTransform
     ''' set before a box changes.
     ''' </summary>
     Private Sub NumericTextBox1_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles NumericTextBox1.ValueChanged, NumericTextBox2.ValueChanged, NumericTextBox3.ValueChanged, NumericTextBox4.ValueChanged, NumericTextBox5.ValueChanged, NumericTextBox6.ValueChanged
-        LoadedChunk.Transform = Util.CreateMatrix(New Microsoft.DirectX.Vector3(NumericTextBox1.Value, NumericTextBox2.Value, NumericTextBox3.Value), New Microsoft.DirectX.Vector3(NumericTextBox4.Value, NumericTextBox5.Value, NumericTextBox6.Value))
+        LoadedChunk.Transform = DalnoZo.Util.CreateMatrix(New Microsoft.DirectX.Vector3(NumericTextBox1.Value, NumericTextBox2.Value, NumericTextBox3.Value), New Microsoft.DirectX.Vector3(NumericTextBox4.Value, NumericTextBox5.Value, NumericTextBox6.Value))
     End Sub
 
     Private Sub UIOldScenegraphTransform_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -53,7 +53,7 @@ Friend Class UIOldScenegraphTransform
             NumericTextBox4.Value = rot.X
             NumericTextBox5.Value = rot.Y
             NumericTextBox6.Value = rot.Z
-            LoadedChunk.Transform = Util.CreateMatrix(New Microsoft.DirectX.Vector3(NumericTextBox1.Value, NumericTextBox2.Value, NumericTextBox3.Value), New Microsoft.DirectX.Vector3(NumericTextBox4.Value, NumericTextBox5.Value, NumericTextBox6.Value))
+            LoadedChunk.Transform = DalnoZo.Util.CreateMatrix(New Microsoft.DirectX.Vector3(NumericTextBox1.Value, NumericTextBox2.Value, NumericTextBox3.Value), New Microsoft.DirectX.Vector3(NumericTextBox4.Value, NumericTextBox5.Value, NumericTextBox6.Value))
         End If
     End Sub
 

@@ -29,7 +29,7 @@ Friend Class UISkeletonJoint
     Private Sub NumericTextBox1_LostFocus(ByVal sender As Object, ByVal e As EventArgs) Handles NumericTextBox4.ValueChanged, NumericTextBox3.ValueChanged, NumericTextBox2.ValueChanged, NumericTextBox1.ValueChanged, NumericTextBox5.ValueChanged, NumericTextBox6.ValueChanged, NumericTextBox7.ValueChanged
         ' Any box change rebuilds the whole rest pose from all six boxes, not just the edited
         ' axis.
-        LoadedChunk.RestPose = Util.CreateMatrix( _
+        LoadedChunk.RestPose = DalnoZo.Util.CreateMatrix( _
             New Vector3(NumericTextBox1.Value, NumericTextBox2.Value, NumericTextBox3.Value), _
             New Vector3(NumericTextBox4.Value, NumericTextBox5.Value, NumericTextBox6.Value))
         ' CType rounds to the nearest even whole number, so 2.5 becomes parent 2.

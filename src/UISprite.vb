@@ -99,7 +99,7 @@ Friend Class UISprite
 
         Dim ofd As New OpenFileDialog()
         ofd.Filter = "Portable Network Graphics (*.png)|*.png"
-        ofd.FileName = Util.FilterFileName(Me.LoadedChunk.Name, True)
+        ofd.FileName = DalnoZo.Util.FilterFileName(Me.LoadedChunk.Name, True)
         ofd.DefaultExt = "png"
 
         If (ofd.ShowDialog() = Windows.Forms.DialogResult.OK) Then
@@ -125,7 +125,7 @@ Friend Class UISprite
 
         If (Me.LoadedChunk.CanGetBitmap()) Then
             Dim sfd As New SaveFileDialog()
-            sfd.FileName = Util.FilterFileName(Me.LoadedChunk.Name, True)
+            sfd.FileName = DalnoZo.Util.FilterFileName(Me.LoadedChunk.Name, True)
             sfd.Filter = "Portable Network Graphics (*.png)|*.png"
             sfd.DefaultExt = "png"
             If (sfd.ShowDialog() = Windows.Forms.DialogResult.OK) Then

@@ -102,8 +102,8 @@ Class UITexture
                     Dim Shader As P3D.ShaderChunk = .LoadedFile.Children(I)
                     ' A shader counts as a reference if either its TEX or its REFL parameter names
                     ' this texture.
-                    If Shader.GetTextureParam("TEX") = CType(LoadedChunk, P3D.NamedChunk).Name OrElse _
-                        Shader.GetTextureParam("REFL") = CType(LoadedChunk, P3D.NamedChunk).Name Then
+                    If Shader.GetTextureParam("TEX", Nothing) = CType(LoadedChunk, P3D.NamedChunk).Name OrElse _
+                        Shader.GetTextureParam("REFL", Nothing) = CType(LoadedChunk, P3D.NamedChunk).Name Then
 
                         FindReferences.AddReference(Shader, .GetDisplayName(Shader))
 

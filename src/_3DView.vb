@@ -12,7 +12,7 @@ Partial Class _3DView
     ''' describes. Reordering the fields makes Direct3D read the wrong bytes. Color is a packed ARGB
     ''' Integer.
     ''' </summary>
-    Public Models As List(Of Model)
+    Public Models As New List(Of Model)
     Public Radius As Single
     Public Centre As Vector3
     Public Min As Vector3
@@ -25,8 +25,8 @@ Partial Class _3DView
     Public Shared RotY As Single = 0
     Public Shared Zoom As Single
     Public LoadedFile As P3D.Chunk
-    Public Shaders As Dictionary(Of String, Shader)
-    Public Textures As Dictionary(Of String, Texture)
+    Public Shaders As New Dictionary(Of String, Shader)
+    Public Textures As New Dictionary(Of String, Texture)
 
     Public Function GetShader(ByVal Name As String) As Shader
         If Shaders.ContainsKey(Name) Then
@@ -512,7 +512,7 @@ Partial Class _3DView
 
     Dim Dragging As Boolean
     Dim OldCursorPos As Point
-    Private Sub _3DView_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub _3DView_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
         If e.Button <> Windows.Forms.MouseButtons.Left Then Exit Sub
         ' Uses screen coordinates, so the drag stays consistent when the cursor leaves the
         ' control.
@@ -521,13 +521,13 @@ Partial Class _3DView
         Me.Cursor = ImagePreview.DragCursor
     End Sub
 
-    Private Sub _3DView_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub _3DView_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseUp
         If e.Button <> Windows.Forms.MouseButtons.Left Then Exit Sub
         Dragging = False
         Me.Cursor = ImagePreview.HoverCursor
     End Sub
 
-    Private Sub _3DView_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub _3DView_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove
         If Not Dragging Then Exit Sub
         Dim Diff As Point = Cursor.Position - New Size(OldCursorPos)
         ' 100 pixels of drag turn the view one radian. About 157 pixels gives a quarter turn.
@@ -537,16 +537,16 @@ Partial Class _3DView
         Process()
     End Sub
 
-    Private Sub _3DView_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
+    Private Sub _3DView_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
         Process()
     End Sub
 
-    Private Sub _3DView_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub _3DView_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Process()
         Me.Cursor = ImagePreview.HoverCursor
     End Sub
 
-    Private Sub _3DView_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub _3DView_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseWheel
         ' One wheel notch reports a delta of 120 and moves the camera by a tenth of Radius.
         ' Example: Radius 10 moves it 1 unit per notch.
         Zoom -= CSng(e.Delta / 120.0F) * (Radius * 0.1F)
