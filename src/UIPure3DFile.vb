@@ -74,7 +74,7 @@ Friend Class UIPure3DFile : Inherits UI
                 Dim Texture As System.Drawing.Bitmap = Chunk.GetBitmap
                 ' Names are filtered for the file system. Two chunks whose filtered names match
                 ' write the same PNG, and the later one wins.
-                Texture.Save(FolderPath & "\" & DalnoZo.Util.FilterFileName(Chunk.Name, True) & ".png", Drawing.Imaging.ImageFormat.Png)
+                Texture.Save(IO.Path.Combine(FolderPath, DalnoZo.Util.FilterFileName(Chunk.Name, True) & ".png"), Drawing.Imaging.ImageFormat.Png)
                 Texture.Dispose()
             Next
         End If
@@ -85,7 +85,7 @@ Friend Class UIPure3DFile : Inherits UI
         If DalnoZo.Util.BrowseForFolder(Me, Nothing, Nothing, True, FolderPath, Nothing) = True Then
             For Each Chunk In LoadedChunk.GetChildrenOfType(Of P3D.SpriteChunk)(P3D.Chunk._Identifier.Sprite)
                 Dim Texture As System.Drawing.Bitmap = Chunk.GetBitmap
-                Texture.Save(FolderPath & "\" & DalnoZo.Util.FilterFileName(Chunk.Name, True) & ".png", Drawing.Imaging.ImageFormat.Png)
+                Texture.Save(IO.Path.Combine(FolderPath, DalnoZo.Util.FilterFileName(Chunk.Name, True) & ".png"), Drawing.Imaging.ImageFormat.Png)
                 Texture.Dispose()
             Next
         End If

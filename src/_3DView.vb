@@ -371,7 +371,7 @@ Partial Class _3DView
                 Vertices(i).UV = New Vector2(0, 0)
             Next
 
-            VertexBuffer = New VertexBuffer(GetType(PositionNormalTexturedColored), BufferSize, _3DView.D3DDevice, 0, PositionNormalTexturedColored.Format, Pool.Managed)
+            VertexBuffer = New VertexBuffer(GetType(PositionNormalTexturedColored), GroundCollision.PrimGroup.Faces.Length * 3, _3DView.D3DDevice, 0, PositionNormalTexturedColored.Format, Pool.Managed)
             Me.Vertices = Vertices
             PrimitiveCount = GroundCollision.PrimGroup.Faces.Length
             PrimitiveType = Direct3D.PrimitiveType.TriangleList
@@ -381,7 +381,7 @@ Partial Class _3DView
 
             ' Each face is written out as three separate vertices, so the buffer holds an
             ' unindexed triangle list. DrawPrimitives reads 3 × PrimitiveCount vertices from it.
-            Dim VBPtr As GraphicsStream = VertexBuffer.Lock(0, BufferSize * Marshal.SizeOf(GetType(PositionNormalTexturedColored)), LockFlags.None)
+            Dim VBPtr As GraphicsStream = VertexBuffer.Lock(0, GroundCollision.PrimGroup.Faces.Length * 3 * Marshal.SizeOf(GetType(PositionNormalTexturedColored)), LockFlags.None)
             Dim Face As uint16array3
             i = 0
             While (i < GroundCollision.PrimGroup.Faces.Length)
@@ -409,14 +409,14 @@ Partial Class _3DView
                 Vertices(i).UV = New Vector2(_Vertex.UV(0).U, _Vertex.UV(0).V)
 
             Next
-            VertexBuffer = New VertexBuffer(GetType(PositionNormalTexturedColored), BufferSize, _3DView.D3DDevice, 0, PositionNormalTexturedColored.Format, Pool.Managed)
+            VertexBuffer = New VertexBuffer(GetType(PositionNormalTexturedColored), OldPrimGroup.TriangleList.Faces.Length * 3, _3DView.D3DDevice, 0, PositionNormalTexturedColored.Format, Pool.Managed)
             Me.Vertices = Vertices
             PrimitiveCount = OldPrimGroup.TriangleList.Faces.Length
             PrimitiveType = Direct3D.PrimitiveType.TriangleList
 
             Me.UpdateBounds()
 
-            Dim VBPtr As GraphicsStream = VertexBuffer.Lock(0, BufferSize * Marshal.SizeOf(GetType(PositionNormalTexturedColored)), LockFlags.None)
+            Dim VBPtr As GraphicsStream = VertexBuffer.Lock(0, OldPrimGroup.TriangleList.Faces.Length * 3 * Marshal.SizeOf(GetType(PositionNormalTexturedColored)), LockFlags.None)
             Dim Face As uint16array3
             i = 0
             While (i < OldPrimGroup.TriangleList.Faces.Length)
