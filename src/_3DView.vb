@@ -357,11 +357,13 @@ Partial Class _3DView
         Public Sub New(ByVal _3DView As _3DView, ByVal GroundCollision As P3D.GroundCollisionChunk)
             Me._3DView = _3DView
 
+            ' Vertices and faces are computed from the chunk's lists on each access, so they are taken once.
+            Dim SourceVertices() As P3D.Vertex = GroundCollision.Vertices, Faces() As uint16array3 = GroundCollision.PrimGroup.Faces
             Dim BufferSize As Integer = GroundCollision.Vertices.Length
             Dim Vertices(BufferSize - 1) As PositionNormalTexturedColored
             Dim i As Integer
             For i = 0 To GroundCollision.Vertices.Length - 1
-                Dim _Vertex As P3D.Vertex = GroundCollision.Vertices(i)
+                Dim _Vertex As P3D.Vertex = SourceVertices(i)
                 Vertices(i).Position = New Vector3(_Vertex.Position.X, _Vertex.Position.Y, _Vertex.Position.Z)
                 Vertices(i).Normal = New Vector3(_Vertex.Normal.X, _Vertex.Normal.Y, _Vertex.Normal.Z)
                 ' Bytes are packed in B,G,R,A order. On a little-endian machine that reads back as
@@ -384,8 +386,8 @@ Partial Class _3DView
             Dim VBPtr As GraphicsStream = VertexBuffer.Lock(0, GroundCollision.PrimGroup.Faces.Length * 3 * Marshal.SizeOf(GetType(PositionNormalTexturedColored)), LockFlags.None)
             Dim Face As uint16array3
             i = 0
-            While (i < GroundCollision.PrimGroup.Faces.Length)
-                Face = GroundCollision.PrimGroup.Faces(i)
+            While (i < Faces.Length)
+                Face = Faces(i)
                 VBPtr.Write(Vertices(Face.A))
                 VBPtr.Write(Vertices(Face.B))
                 VBPtr.Write(Vertices(Face.C))
@@ -398,11 +400,13 @@ Partial Class _3DView
         Public Sub New(ByVal _3DView As _3DView, ByVal OldPrimGroup As P3D.OldPrimGroupChunk)
             Me._3DView = _3DView
 
+            ' Vertices and faces are computed from the chunk's lists on each access, so they are taken once.
+            Dim SourceVertices() As P3D.Vertex = OldPrimGroup.Vertices, Faces() As uint16array3 = OldPrimGroup.TriangleList.Faces
             Dim BufferSize As Integer = OldPrimGroup.Vertices.Length
             Dim Vertices(BufferSize - 1) As PositionNormalTexturedColored
             Dim i As Integer
             For i = 0 To OldPrimGroup.Vertices.Length - 1
-                Dim _Vertex As P3D.Vertex = OldPrimGroup.Vertices(i)
+                Dim _Vertex As P3D.Vertex = SourceVertices(i)
                 Vertices(i).Position = New Vector3(_Vertex.Position.X, _Vertex.Position.Y, _Vertex.Position.Z)
                 Vertices(i).Normal = New Vector3(_Vertex.Normal.X, _Vertex.Normal.Y, _Vertex.Normal.Z)
                 Vertices(i).Color = BitConverter.ToInt32(New Byte() {_Vertex.Colour.Blue, _Vertex.Colour.Green, _Vertex.Colour.Red, _Vertex.Colour.Alpha}, 0)
@@ -419,8 +423,8 @@ Partial Class _3DView
             Dim VBPtr As GraphicsStream = VertexBuffer.Lock(0, OldPrimGroup.TriangleList.Faces.Length * 3 * Marshal.SizeOf(GetType(PositionNormalTexturedColored)), LockFlags.None)
             Dim Face As uint16array3
             i = 0
-            While (i < OldPrimGroup.TriangleList.Faces.Length)
-                Face = OldPrimGroup.TriangleList.Faces(i)
+            While (i < Faces.Length)
+                Face = Faces(i)
                 VBPtr.Write(Vertices(Face.A))
                 VBPtr.Write(Vertices(Face.B))
                 VBPtr.Write(Vertices(Face.C))
