@@ -357,12 +357,12 @@ Partial Class _3DView
         Public Sub New(ByVal _3DView As _3DView, ByVal GroundCollision As P3D.GroundCollisionChunk)
             Me._3DView = _3DView
 
-            ' Vertices and faces are computed from the chunk's lists on each access, so they are taken once.
+            ' The chunk computes Vertices and Faces from its lists on each access, so they are taken once.
             Dim SourceVertices() As P3D.Vertex = GroundCollision.Vertices, Faces() As uint16array3 = GroundCollision.PrimGroup.Faces
-            Dim BufferSize As Integer = GroundCollision.Vertices.Length
+            Dim BufferSize As Integer = SourceVertices.Length
             Dim Vertices(BufferSize - 1) As PositionNormalTexturedColored
             Dim i As Integer
-            For i = 0 To GroundCollision.Vertices.Length - 1
+            For i = 0 To SourceVertices.Length - 1
                 Dim _Vertex As P3D.Vertex = SourceVertices(i)
                 Vertices(i).Position = New Vector3(_Vertex.Position.X, _Vertex.Position.Y, _Vertex.Position.Z)
                 Vertices(i).Normal = New Vector3(_Vertex.Normal.X, _Vertex.Normal.Y, _Vertex.Normal.Z)
@@ -373,9 +373,9 @@ Partial Class _3DView
                 Vertices(i).UV = New Vector2(0, 0)
             Next
 
-            VertexBuffer = New VertexBuffer(GetType(PositionNormalTexturedColored), GroundCollision.PrimGroup.Faces.Length * 3, _3DView.D3DDevice, 0, PositionNormalTexturedColored.Format, Pool.Managed)
+            VertexBuffer = New VertexBuffer(GetType(PositionNormalTexturedColored), Faces.Length * 3, _3DView.D3DDevice, 0, PositionNormalTexturedColored.Format, Pool.Managed)
             Me.Vertices = Vertices
-            PrimitiveCount = GroundCollision.PrimGroup.Faces.Length
+            PrimitiveCount = Faces.Length
             PrimitiveType = Direct3D.PrimitiveType.TriangleList
 
             ' Bounds come from the source vertex array, so vertices no face uses still count.
@@ -383,7 +383,7 @@ Partial Class _3DView
 
             ' Each face is written out as three separate vertices, so the buffer holds an
             ' unindexed triangle list. DrawPrimitives reads 3 × PrimitiveCount vertices from it.
-            Dim VBPtr As GraphicsStream = VertexBuffer.Lock(0, GroundCollision.PrimGroup.Faces.Length * 3 * Marshal.SizeOf(GetType(PositionNormalTexturedColored)), LockFlags.None)
+            Dim VBPtr As GraphicsStream = VertexBuffer.Lock(0, Faces.Length * 3 * Marshal.SizeOf(GetType(PositionNormalTexturedColored)), LockFlags.None)
             Dim Face As uint16array3
             i = 0
             While (i < Faces.Length)
@@ -400,12 +400,12 @@ Partial Class _3DView
         Public Sub New(ByVal _3DView As _3DView, ByVal OldPrimGroup As P3D.OldPrimGroupChunk)
             Me._3DView = _3DView
 
-            ' Vertices and faces are computed from the chunk's lists on each access, so they are taken once.
+            ' The chunk computes Vertices and Faces from its lists on each access, so they are taken once.
             Dim SourceVertices() As P3D.Vertex = OldPrimGroup.Vertices, Faces() As uint16array3 = OldPrimGroup.TriangleList.Faces
-            Dim BufferSize As Integer = OldPrimGroup.Vertices.Length
+            Dim BufferSize As Integer = SourceVertices.Length
             Dim Vertices(BufferSize - 1) As PositionNormalTexturedColored
             Dim i As Integer
-            For i = 0 To OldPrimGroup.Vertices.Length - 1
+            For i = 0 To SourceVertices.Length - 1
                 Dim _Vertex As P3D.Vertex = SourceVertices(i)
                 Vertices(i).Position = New Vector3(_Vertex.Position.X, _Vertex.Position.Y, _Vertex.Position.Z)
                 Vertices(i).Normal = New Vector3(_Vertex.Normal.X, _Vertex.Normal.Y, _Vertex.Normal.Z)
@@ -413,14 +413,14 @@ Partial Class _3DView
                 Vertices(i).UV = New Vector2(_Vertex.UV(0).U, _Vertex.UV(0).V)
 
             Next
-            VertexBuffer = New VertexBuffer(GetType(PositionNormalTexturedColored), OldPrimGroup.TriangleList.Faces.Length * 3, _3DView.D3DDevice, 0, PositionNormalTexturedColored.Format, Pool.Managed)
+            VertexBuffer = New VertexBuffer(GetType(PositionNormalTexturedColored), Faces.Length * 3, _3DView.D3DDevice, 0, PositionNormalTexturedColored.Format, Pool.Managed)
             Me.Vertices = Vertices
-            PrimitiveCount = OldPrimGroup.TriangleList.Faces.Length
+            PrimitiveCount = Faces.Length
             PrimitiveType = Direct3D.PrimitiveType.TriangleList
 
             Me.UpdateBounds()
 
-            Dim VBPtr As GraphicsStream = VertexBuffer.Lock(0, OldPrimGroup.TriangleList.Faces.Length * 3 * Marshal.SizeOf(GetType(PositionNormalTexturedColored)), LockFlags.None)
+            Dim VBPtr As GraphicsStream = VertexBuffer.Lock(0, Faces.Length * 3 * Marshal.SizeOf(GetType(PositionNormalTexturedColored)), LockFlags.None)
             Dim Face As uint16array3
             i = 0
             While (i < Faces.Length)
