@@ -711,12 +711,14 @@ Partial Class P3D
                 Dim y As Integer = 0
                 Dim g As Graphics = Graphics.FromImage(b)
                 ' SourceCopy makes each tile replace the pixels under it, alpha included, so
-                ' overlapping borders are not blended.
+                ' overlapping borders are not blended. The clip keeps each draw to its tile, as
+                ' libgdiplus would otherwise clear the rest of the bitmap.
                 g.CompositingMode = Drawing2D.CompositingMode.SourceCopy
                 For i As Integer = 0 To Children.Count - 1
                     If Children(i).GetType Is GetType(ImageChunk) Then
                         Dim b2 As Bitmap = (CType(Children(i), ImageChunk)).GetBitmap
                         If b2 IsNot Nothing Then
+                            g.SetClip(New Rectangle(x, y, b2.Width, b2.Height))
                             g.DrawImage(b2, New Rectangle(x, y, b2.Width, b2.Height))
                             ' Each tile after the first starts 2*BlitBorder pixels before the
                             ' previous tile's right edge, so its border overdraws the neighbour's

@@ -133,6 +133,8 @@ Friend Class P3DEditor
 		' Closes an open menu so it cannot act on nodes from the previous file.
 		ContextMenuStrip1.Close()
 
+		' Mono's TreeView keeps reporting a removed node as selected, so the selection is dropped first.
+		TreeView1.SelectedNode = Nothing
 		TreeView1.Nodes.Clear()
 		StoredLoadedFile = NewFile
 
@@ -266,6 +268,7 @@ Friend Class P3DEditor
 			StoredLoadedFile = NewChunk
 			LoadedNode = GetChunkNode(NewChunk)
 
+			TreeView1.SelectedNode = Nothing
 			TreeView1.Nodes.Clear()
 
 			' This runs while the tree is empty. The old panel's edits are applied and the panel
@@ -513,13 +516,15 @@ Friend Class P3DEditor
 					Dim DataStore As New IO.MemoryStream(Data(Index))
 					Dim NewChunk As Chunk = LoadSubChunk(Nothing, DataStore)
 
-					If sender Is BeforeToolStripMenuItem1 OrElse sender Is AfterToolStripMenuItem1 Then
-						AddChunk(Node.Parent.Tag, NewChunk, Node.Index + If(sender Is AfterToolStripMenuItem1, 1, 0))
+					If sender Is BeforeToolStripMenuItem1 OrElse sender Is AfterToolStripMenuItem1 OrElse (sender Is OverToolStripMenuItem1 AndAlso Index > 0) Then
+						AddChunk(Node.Parent.Tag, NewChunk, Node.Index + If(sender Is BeforeToolStripMenuItem1, 0, 1))
 					ElseIf sender Is OverToolStripMenuItem1 Then
 						ReplaceChunk(Node.Tag, NewChunk)
 					ElseIf sender Is IntoToolStripMenuItem1 Then
 						AddChunk(Node.Tag, NewChunk)
 					End If
+					' After and Over go on after the chunk just pasted, so the chunks keep their order.
+					If sender Is AfterToolStripMenuItem1 OrElse sender Is OverToolStripMenuItem1 Then Node = GetChunkNode(NewChunk, False)
 
 					DataStore.Close()
 					DataStore.Dispose()

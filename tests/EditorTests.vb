@@ -52,12 +52,17 @@ Public Class EditorTests
         Dim Root As New Pure3DFileChunk(Nothing)
         Root.Children.Add(New NamedDataChunk(Root, Chunk._Identifier.Light) With {.Name = "lamp", .Data = {}})
         IO.File.WriteAllBytes(Other, TestFiles.WriteBytes(Root))
+        Editor.TreeView1.SelectedNode = RootNode.Nodes(0)
 
         Dim Data As New DataObject("FileDrop", New String() {Other})
         Raise(Editor, "OnDragDrop", New DragEventArgs(Data, 0, 0, 0, DragDropEffects.Move, DragDropEffects.Move))
 
         Assert.Equal(Other, Editor.LoadedFileName)
         Assert.Equal({"""lamp"" (Light (0x13000))"}, NodeTexts(RootNode))
+        ' No panel shows the old file's chunk; selecting a node of the new tree opens its panel.
+        Assert.Null(Editor.ActiveUI)
+        Editor.TreeView1.SelectedNode = RootNode.Nodes(0)
+        Assert.Equal("lamp", CType(CType(Editor.ActiveUI, UIData).LoadedChunk, NamedChunk).Name)
     End Sub
 
     <Fact>
@@ -94,8 +99,10 @@ Public Class EditorTests
     <Fact>
     Public Sub RestoreReloadsTheBackupOrElseTheSavedFile()
         Editor.RemoveChunk(Editor.LoadedFile.Children(0))
+        Editor.TreeView1.SelectedNode = RootNode.Nodes(0)
         Editor.Button2.PerformClick()
         Assert.Equal(10, RootNode.Nodes.Count)
+        Assert.Null(Editor.ActiveUI)
 
         Editor.RemoveChunk(Editor.LoadedFile.Children(0))
         Editor.Save()
@@ -194,13 +201,17 @@ Public Class EditorTests
         Raise(Editor.TreeView1, "OnKeyDown", New KeyEventArgs(Keys.Control Or Keys.V))
         Assert.Equal("""tex"" (Texture (0x19000))", RootNode.Nodes(RootNode.Nodes.Count - 1).Text)
 
-        ' Copy Children of the mesh holds its primitive group, which then replaces the locator.
-        Editor.TreeView1.SelectedNode = RootNode.Nodes(3)
-        Editor.ChildrenToolStripMenuItem1.PerformClick()
+        ' Copy Children of the locator holds its trigger and matrix, which replace the shader and
+        ' go after the texture, in their order.
         Editor.TreeView1.SelectedNode = RootNode.Nodes(4)
+        Editor.ChildrenToolStripMenuItem1.PerformClick()
+        Editor.TreeView1.SelectedNode = RootNode.Nodes(2)
         Editor.OverToolStripMenuItem1.PerformClick()
-        Assert.Equal("(Old Primitive Group (0x10002))", RootNode.Nodes(4).Text)
-        Assert.IsType(Of OldPrimGroupChunk)(Editor.LoadedFile.Children(4))
+        Editor.TreeView1.SelectedNode = RootNode.Nodes(0)
+        Editor.AfterToolStripMenuItem1.PerformClick()
+        Editor.Button1.PerformClick()
+        Dim Saved As Chunk = TestFiles.LoadBytes(IO.File.ReadAllBytes(Path))
+        Assert.Equal({GetType(TextureChunk), GetType(TriggerChunk), GetType(Locator2MatrixChunk), GetType(HitAndRunLocatorChunk), GetType(TriggerChunk), GetType(Locator2MatrixChunk), GetType(MeshChunk)}, Saved.Children.Take(7).Select(Function(Child) Child.GetType))
     End Sub
 
     <Fact>

@@ -13,8 +13,8 @@ Public Class PanelTests
     Private ReadOnly Editor As P3DEditor
 
     ''' <summary>
-    ''' The sample file, plus: 10 sprite, 11 skin, 12 ground collision, 13 history, 14 static world
-    ''' mesh, 15 light group, 16 a light group too short to read (an ErrorChunk once loaded). The transform (4) is named
+    ''' The sample file, plus: 10 sprite of a red and a blue tile, 11 skin, 12 ground collision, 13 history, 14 static world
+    ''' mesh, 15 light group, 16 a light group too short to read (an ErrorChunk once loaded), 17 bounding box. The transform (4) is named
     ''' after the mesh, so the mesh's search finds it.
     ''' </summary>
     Public Sub New()
@@ -24,7 +24,12 @@ Public Class PanelTests
         Shader.SetFloatParam("SHIN", 0.5)
         Shader.SetColourParam("DIFF", Color.FromArgb(255, 1, 2, 3))
         CType(Root.Children(4), NamedChunk).Name = "mesh"
-        Root.Children.Add(New SpriteChunk(Root, New Bitmap(8, 4), "sprite"))
+        Dim Red As New Bitmap(4, 4), Blue As New Bitmap(4, 4)
+        Graphics.FromImage(Red).Clear(Color.Red)
+        Graphics.FromImage(Blue).Clear(Color.Blue)
+        Dim Sprite As New SpriteChunk(Root, Red, "sprite") With {.ImageWidth = 8}
+        Sprite.Children.Add(New ImageChunk(Sprite, Blue, "right"))
+        Root.Children.Add(Sprite)
         Root.Children.Add(New SkinChunk(Root, Chunk._Identifier.Skin) With {.Name = "skin", .SkeletonName = "skeleton"})
         Root.Children.Add(New GroundCollisionChunk(Root, Chunk._Identifier.GroundCollision) With {.Indices = {0UI, 1UI, 2UI}, .Positions = {New Vector3(0, 0, 0), New Vector3(2, 0, 0), New Vector3(0, 2, 0)}, .Normals = {New Vector3(0, 0, 1)}})
         Root.Children.Add(New HistoryChunk(Root, Chunk._Identifier.History) With {.History = {"a", "b"}})
@@ -33,6 +38,7 @@ Public Class PanelTests
         Root.Children.Add(World)
         Root.Children.Add(New LightGroupChunk(Root, Chunk._Identifier.LightGroup) With {.Name = "lights", .Lights = {"sun"}})
         Root.Children.Add(New DataChunk(Root, Chunk._Identifier.LightGroup, {}))
+        Root.Children.Add(New BoundingBoxChunk(Root, New Vector3(1, 2, 3), New Vector3(4, 5, 6.5)))
         Editor = Editors.Open(Folder, Root)
     End Sub
 
@@ -98,7 +104,9 @@ Public Class PanelTests
     <Fact>
     Public Sub SpritePanelEditsSizeShaderAndBorder()
         Dim Panel = Open(Of UISprite)(10)
-        Assert.Equal(New Size(8, 4), Panel.FixedPanel1.Image.Size)
+        Dim Preview As Bitmap = Panel.FixedPanel1.Image
+        Assert.Equal(New Size(8, 4), Preview.Size)
+        Assert.Equal({Color.Red.ToArgb, Color.Blue.ToArgb}, {Preview.GetPixel(0, 0).ToArgb, Preview.GetPixel(7, 3).ToArgb})
         Type(Panel.NumericTextBox1, "320")
         Type(Panel.TextBox1, "font")
         Type(Panel.NumericTextBox5, "2")
@@ -284,6 +292,8 @@ Public Class PanelTests
 
         Assert.Equal({"Image Data"}, Rows(Open(Of UIData)(0, 0, 0)).Keys)
         Assert.Equal(1UI, Rows(Open(Of UIData)(15))("Number of Lights").Value)
+        Dim Box = Rows(Open(Of UIData)(17))
+        Assert.Equal("X: 4 Y: 5 Z: 6.5", Box("High").PropertyDescriptor.Converter.ConvertToString(Box("High").Value))
     End Sub
 
     <Fact>

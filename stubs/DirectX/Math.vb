@@ -49,6 +49,10 @@ Public Structure Vector3
     Public Shared Operator *(ByVal s As Single, ByVal v As Vector3) As Vector3
         Return New Vector3(s * v.X, s * v.Y, s * v.Z)
     End Operator
+
+    Public Overrides Function ToString() As String
+        Return String.Format("X: {0} Y: {1} Z: {2}", X, Y, Z)
+    End Function
 End Structure
 
 Public Structure Quaternion
