@@ -404,7 +404,9 @@ Partial Friend NotInheritable Class P3D
                 End If
             Else
                 ' With children present, the header is skipped and the children are read first. An
-                ' overriding ReadHeader can therefore already see Children.
+                ' overriding ReadHeader can therefore already see Children. A header shorter than the
+                ' 12-byte prefix would seek back onto the chunk and read it again without end.
+                If HeaderLength < 12 Then Throw New Exception("Header length is shorter than the chunk prefix.")
                 Stream.Seek(CLng(HeaderLength) - 12, IO.SeekOrigin.Current)
                 ReadChildren(Stream, ChunkEnd)
                 If Stream.Position <> ChunkEnd Then

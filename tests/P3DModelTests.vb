@@ -30,6 +30,17 @@ Public Class P3DModelTests
     End Sub
 
     <Fact>
+    Public Sub HeaderShorterThanTheChunkPrefixIsRefused()
+        Dim Root As New P3D.Pure3DFileChunk(Nothing)
+        AddChild(Root, New DataChunk(Root, Chunk._Identifier.WorldInfo, New Byte(11) {}))
+        Dim Bytes As Byte() = WriteBytes(Root)
+        ' The child's header length becomes 0 while its chunk length stays 24.
+        BitConverter.GetBytes(0UI).CopyTo(Bytes, BitConverter.ToInt32(Bytes, 4) + 4)
+
+        Assert.Equal("Header length is shorter than the chunk prefix.", Assert.ThrowsAny(Of Exception)(Function() LoadBytes(Bytes)).Message)
+    End Sub
+
+    <Fact>
     Public Sub HeaderThatOverrunsItsChunkIsKeptAsErrorChunk()
         Dim Root As New P3D.Pure3DFileChunk(Nothing)
         ' A physics vector needs 12 header bytes; this one has 8, so reading runs into the next chunk.
