@@ -90,7 +90,9 @@ Partial Friend Class NumericTextBox
     Public Function TryParse(ByVal S As String, ByRef Result As Object) As Boolean
         If IsNumeric(S) = False Then Return False
 
-        Dim Value As Double = Val(S)
+        ' CDbl reads S in the current culture, as IsNumeric did, so group separators and a
+        ' decimal comma keep their meaning.
+        Dim Value As Double = CDbl(S)
 
         If Type <> Types.Double AndAlso Type <> Types.Single Then
             ' Math.Round rounds halves to even, so "2.5" gives 2 and "3.5" gives 4.

@@ -25,7 +25,7 @@ Module Util
                 ' Colour channels are scaled from 0-255 to 0-1. For example, R = 128 gives 128
                 ' / 255 ≈ 0.502. A shader without a DIFF parameter falls back to white, giving
                 ' "Kd 1 1 1".
-                Writer.WriteLine("Kd " & CDbl(Colour.R / 255).ToString & " " & CDbl(Colour.G / 255).ToString & " " & CDbl(Colour.B / 255).ToString & "")
+                Writer.WriteLine("Kd " & CDbl(Colour.R / 255).ToString(Globalization.CultureInfo.InvariantCulture) & " " & CDbl(Colour.G / 255).ToString(Globalization.CultureInfo.InvariantCulture) & " " & CDbl(Colour.B / 255).ToString(Globalization.CultureInfo.InvariantCulture) & "")
                 If Texture IsNot Nothing Then
                     ' The texture name is written as a PNG file name. No line is written when
                     ' the shader has no TEX parameter.

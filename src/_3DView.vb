@@ -78,11 +78,10 @@ Partial Class _3DView
         Radius = 0
         i = 0
         While i < Models.Count
-            ' Pushes each model centre outward by its radius, along the direction of that centre
-            ' from the origin. It then measures the distance to the combined centre. Example:
-            ' model centre (3,0,0), radius 1, combined centre at the origin: the point is (4,0,0),
-            ' so d = 4.
-            Dim d As Single = (Models(i).Centre + (Models(i).Radius * Vector3.Normalize(Models(i).Centre)) - Centre).Length
+            ' The farthest reach of each model from the combined centre is the distance to the
+            ' model centre plus the model's radius. Example: model centre (3,0,0), radius 1,
+            ' combined centre at the origin: d = 4.
+            Dim d As Single = (Models(i).Centre - Centre).Length + Models(i).Radius
             If d > Radius Then Radius = d
             i += 1
         End While

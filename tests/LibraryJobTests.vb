@@ -44,6 +44,13 @@ Public Class LibraryJobTests
             Mesh.ConvertToOBJ(Exported)
             Exported.MTLLib = "mesh.mtl"
             Exported.SaveOBJ(Path)
+            ' Its MTL gives the shader's colour with decimal points, whatever the culture.
+            Dim Root As New Pure3DFileChunk(Nothing)
+            Root.Children.Add(New ShaderChunk(Root, Chunk._Identifier.Shader) With {.Name = "shader"})
+            CType(Root.Children(0), ShaderChunk).SetColourParam("DIFF", Color.FromArgb(255, 255, 51, 0))
+            Dim MTL As New StringWriter
+            TestFiles.InCulture("de-DE", Sub() Util.WriteMTLFile(MTL, Root, Exported))
+            Assert.Contains("Kd 1 0.2 0", MTL.ToString)
             Dim Imported As New DalnoZo.Model
             Imported.LoadOBJ(Path)
             Assert.True(Imported.HasVertexNormals)

@@ -191,10 +191,13 @@ Public Class PanelTests
         Assert.True(Panel.Button2.Enabled)
         Panel.Button2.PerformClick()
         Type(Panel.NumericTextBox4, "10")
+        ' Typed numbers are read in the user's culture: a group separator, and a decimal comma.
+        TestFiles.InCulture("en-US", Sub() Type(Panel.NumericTextBox5, "1,000"))
+        TestFiles.InCulture("de-DE", Sub() Type(Panel.NumericTextBox6, "2,5"))
 
         Dim Trigger As TriggerChunk = Saved(3, 0)
         Assert.Equal(New Vector3(1, 2, 3), Trigger.Position)
-        Assert.Equal(New Vector3(10, 5, 6), Trigger.Size)
+        Assert.Equal(New Vector3(10, 1000, 2.5), Trigger.Size)
     End Sub
 
     <Fact>
@@ -329,7 +332,7 @@ Public Class PanelTests
     Public Sub ViewFramesAMeshByItsPositions()
         Dim Mesh As New MeshChunk(Nothing, Chunk._Identifier.Mesh) With {.Name = "quad"}
         Dim Group = TestFiles.AddChild(Mesh, New OldPrimGroupChunk(Mesh, 0, "shader", OldPrimGroupChunk._PrimitiveType.TriangleList))
-        TestFiles.AddChild(Group, New PositionListChunk(Group, {New Vector3(0, 0, 0), New Vector3(4, 0, 0), New Vector3(4, 2, 0), New Vector3(0, 2, 0)}))
+        Dim Positions = TestFiles.AddChild(Group, New PositionListChunk(Group, {New Vector3(0, 0, 0), New Vector3(4, 0, 0), New Vector3(4, 2, 0), New Vector3(0, 2, 0)}))
         TestFiles.AddChild(Group, New IndexListChunk(Group, {0UI, 1UI, 2UI, 0UI, 2UI, 3UI}))
         Using View As New _3DView With {.LoadedFile = Editor.LoadedFile}
             View.LoadModel(Mesh)
@@ -337,6 +340,11 @@ Public Class PanelTests
             Assert.Equal(New Vector3(2, 1, 0), View.Centre)
             Assert.Equal(CSng(Math.Sqrt(5)), View.Radius, 4)
             Assert.Equal(3 * View.Radius, _3DView.Zoom)
+
+            ' The same quad centred on the origin is framed by the same radius.
+            Positions.Positions = Positions.Positions.Select(Function(P) P - New Vector3(2, 1, 0)).ToArray
+            View.LoadModel(Mesh)
+            Assert.Equal(CSng(Math.Sqrt(5)), View.Radius, 4)
         End Using
     End Sub
 End Class

@@ -59,6 +59,19 @@ Friend Module TestFiles
     End Function
 
     ''' <summary>
+    ''' Runs Action with the thread's culture set to Name, then puts the old culture back.
+    ''' </summary>
+    Sub InCulture(ByVal Name As String, ByVal Action As Action)
+        Dim Culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo(Name)
+        Try
+            Action()
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = Culture
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Asserts that two trees have the same classes, identifiers and public field values, and that
     ''' reading Actual gave no warnings.
     ''' </summary>
