@@ -62,11 +62,11 @@ Partial Friend Class ImagePreview
 
             Dim BufferGraphics As Graphics = Graphics.FromImage(Buffer)
             ' This shift lets later drawing use control coordinates while the bitmap's origin
-            ' is the clip's top-left.
+            ' is the clip's top-left. The brush is shifted with it, so it only follows the scroll.
             BufferGraphics.TranslateTransform(-e.ClipRectangle.X, -e.ClipRectangle.Y)
 
             Dim BackgroundBrush As TextureBrush = New TextureBrush(My.Resources.Grid)
-            BackgroundBrush.TranslateTransform(AutoScrollPosition.X - e.ClipRectangle.X, AutoScrollPosition.Y - e.ClipRectangle.Y)
+            BackgroundBrush.TranslateTransform(AutoScrollPosition.X, AutoScrollPosition.Y)
             BufferGraphics.FillRectangle(BackgroundBrush, e.ClipRectangle)
             BackgroundBrush.Dispose()
 

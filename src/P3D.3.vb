@@ -367,7 +367,11 @@ Partial Class P3D
                 GetBitmap = DDS.LoadDDS(mem)
                 mem.Close()
             Else
-                Dim bmp As Image = Image.FromStream(mem)
+                ' The image needs its stream for as long as it lives, so a copy that does not is
+                ' returned before the stream is closed.
+                Dim img As Image = Image.FromStream(mem)
+                Dim bmp As Image = New Bitmap(img)
+                img.Dispose()
                 mem.Close()
                 GetBitmap = bmp
             End If

@@ -113,7 +113,7 @@ Partial Friend NotInheritable Class P3D
         Public Modulo As UInt32
         Public Hashes As New List(Of UInt32)
         Public Offsets As New List(Of UInt32)
-        Public Buffer As String
+        Public Buffer As String = ""
 
         Public Sub New(ByVal ParentChunk As Chunk, ByVal Identifier As Chunk._Identifier)
             MyBase.New(ParentChunk, Identifier)

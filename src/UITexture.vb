@@ -29,7 +29,7 @@ Class UITexture
         MyBase.LoadChunk(Chunk)
 
         LoadedChunk = Chunk
-        LoadedName = DalnoZo.Util.FilterFileName(CType(Chunk, P3D.NamedChunk).Name, True)
+        If Not Chunk Is Nothing Then LoadedName = DalnoZo.Util.FilterFileName(CType(Chunk, P3D.NamedChunk).Name, True)
 
         Enabled = (Not LoadedChunk Is Nothing)
         If Enabled Then
