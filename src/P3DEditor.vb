@@ -355,10 +355,10 @@ Friend Class P3DEditor
 				SetAttr(LoadedFileName, FileAttribute.Normal)
 			End If
 
-			Dim Stream As New IO.FileStream(LoadedFileName, IO.FileMode.Create)
-			LoadedFile.Write(Stream)
-			Stream.Close()
-			Stream.Dispose()
+			Using Stream As New IO.FileStream(LoadedFileName, IO.FileMode.Create)
+				LoadedFile.Write(Stream)
+				Stream.Close()
+			End Using
 		End If
 	End Sub
 	Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
@@ -372,11 +372,11 @@ Friend Class P3DEditor
 			' Restore prefers the .bak file. Without one, it reloads the saved file itself.
 			If IO.File.Exists(FileName & ".bak") Then FileName &= ".bak"
 			If IO.File.Exists(FileName) Then
-				Dim Stream As New IO.FileStream(FileName, IO.FileMode.Open, IO.FileAccess.Read)
-				Dim NewFile As Chunk = LoadSubChunk(Nothing, Stream)
-				ReplaceChunk(LoadedFile, NewFile)
-				Stream.Close()
-				Stream.Dispose()
+				Using Stream As New IO.FileStream(FileName, IO.FileMode.Open, IO.FileAccess.Read)
+					Dim NewFile As Chunk = LoadSubChunk(Nothing, Stream)
+					ReplaceChunk(LoadedFile, NewFile)
+					Stream.Close()
+				End Using
 			End If
 		End If
 	End Sub
@@ -402,10 +402,10 @@ Friend Class P3DEditor
 			If GetType(NamedChunk).IsAssignableFrom(Chunk.GetType) Then Dialog.FileName = FilterFileName(CType(Chunk, NamedChunk).Name, True)
 			Dialog.DefaultExt = "p3d"
 			If Dialog.ShowDialog = Windows.Forms.DialogResult.OK Then
-				Dim Stream As New IO.FileStream(Dialog.FileName, IO.FileMode.Create)
-				Chunk.Write(Stream)
-				Stream.Close()
-				Stream.Dispose()
+				Using Stream As New IO.FileStream(Dialog.FileName, IO.FileMode.Create)
+					Chunk.Write(Stream)
+					Stream.Close()
+				End Using
 			End If
 		End If
 	End Sub
@@ -438,20 +438,20 @@ Friend Class P3DEditor
 			Dialog.DefaultExt = "p3d"
 
 			If Dialog.ShowDialog = Windows.Forms.DialogResult.OK Then
-				Dim Stream As New IO.FileStream(Dialog.FileName, IO.FileMode.Open, IO.FileAccess.Read)
-				Dim ChildChunk As Chunk = LoadSubChunk(Nothing, Stream)
+				Using Stream As New IO.FileStream(Dialog.FileName, IO.FileMode.Open, IO.FileAccess.Read)
+					Dim ChildChunk As Chunk = LoadSubChunk(Nothing, Stream)
 
-				If sender Is BeforeToolStripMenuItem OrElse sender Is AfterToolStripMenuItem Then
-					' After inserts at Index+1, just past the selected node.
-					AddChunk(Node.Parent.Tag, ChildChunk, Node.Index + If(sender Is AfterToolStripMenuItem, 1, 0))
-				ElseIf sender Is OverToolStripMenuItem Then
-					ReplaceChunk(Node.Tag, ChildChunk)
-				ElseIf sender Is IntoToolStripMenuItem Then
-					AddChunk(Node.Tag, ChildChunk)
-				End If
+					If sender Is BeforeToolStripMenuItem OrElse sender Is AfterToolStripMenuItem Then
+						' After inserts at Index+1, just past the selected node.
+						AddChunk(Node.Parent.Tag, ChildChunk, Node.Index + If(sender Is AfterToolStripMenuItem, 1, 0))
+					ElseIf sender Is OverToolStripMenuItem Then
+						ReplaceChunk(Node.Tag, ChildChunk)
+					ElseIf sender Is IntoToolStripMenuItem Then
+						AddChunk(Node.Tag, ChildChunk)
+					End If
 
-				Stream.Close()
-				Stream.Dispose()
+					Stream.Close()
+				End Using
 			End If
 		End If
 	End Sub
