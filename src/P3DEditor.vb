@@ -357,7 +357,6 @@ Friend Class P3DEditor
 
 			Using Stream As New IO.FileStream(LoadedFileName, IO.FileMode.Create)
 				LoadedFile.Write(Stream)
-				Stream.Close()
 			End Using
 		End If
 	End Sub
@@ -375,7 +374,6 @@ Friend Class P3DEditor
 				Using Stream As New IO.FileStream(FileName, IO.FileMode.Open, IO.FileAccess.Read)
 					Dim NewFile As Chunk = LoadSubChunk(Nothing, Stream)
 					ReplaceChunk(LoadedFile, NewFile)
-					Stream.Close()
 				End Using
 			End If
 		End If
@@ -404,7 +402,6 @@ Friend Class P3DEditor
 			If Dialog.ShowDialog = Windows.Forms.DialogResult.OK Then
 				Using Stream As New IO.FileStream(Dialog.FileName, IO.FileMode.Create)
 					Chunk.Write(Stream)
-					Stream.Close()
 				End Using
 			End If
 		End If
@@ -449,8 +446,6 @@ Friend Class P3DEditor
 					ElseIf sender Is IntoToolStripMenuItem Then
 						AddChunk(Node.Tag, ChildChunk)
 					End If
-
-					Stream.Close()
 				End Using
 			End If
 		End If
