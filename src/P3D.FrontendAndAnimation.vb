@@ -18,8 +18,8 @@ Partial Friend NotInheritable Class P3D
 
                 For Each child As P3D.Chunk In Children
                     If child.IsType(Chunk._Identifier.FrontendLanguage, GetType(FrontendLanguageChunk)) Then
-                        Dim chunc As FrontendLanguageChunk = DirectCast(child, FrontendLanguageChunk)
-                        Select Case chunc.Language
+                        Dim LanguageChunk As FrontendLanguageChunk = DirectCast(child, FrontendLanguageChunk)
+                        Select Case LanguageChunk.Language
                             Case FrontendLanguageChunk._Language.English
                                 str &= "E"
                             Case FrontendLanguageChunk._Language.French

@@ -1,7 +1,7 @@
 Imports System.Reflection
 
 ''' <summary>
-''' The main window's jobs, through P3DEditor as the program runs it: a file made in the test is
+''' The main window's commands, through P3DEditor as the program runs it: a file made in the test is
 ''' loaded, nodes are selected and the menu items and keys act on them.
 ''' </summary>
 Public Class EditorTests

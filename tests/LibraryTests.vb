@@ -2,9 +2,9 @@ Imports System.IO
 Imports Microsoft.DirectX
 
 ''' <summary>
-''' The jobs that rest on the replacement library in stubs/DalnoZo, through the program's own code.
+''' The work that rests on the replacement library in stubs/DalnoZo, through the program's own code.
 ''' </summary>
-Public Class LibraryJobTests
+Public Class LibraryTests
 
     <Fact>
     Public Sub NamesWrittenWithWriteStringReadBackWithoutWarning()
