@@ -280,7 +280,7 @@ Partial Friend NotInheritable Class P3D
         Public ParentChunk As Chunk
         Public Tag As Object
         Public Warnings As New List(Of String)
-        Public Identifier2 As _Identifier
+        Public Identifier As _Identifier
         Public Children As New List(Of Chunk)
 
         ''' <summary>
@@ -289,7 +289,7 @@ Partial Friend NotInheritable Class P3D
         ''' lookups below.
         ''' </summary>
         Public Function IsType(ByVal Identifier As _Identifier, ByVal Type As Type) As Boolean
-            If Identifier2 <> Identifier Then Return False
+            If Me.Identifier <> Identifier Then Return False
             If Not Type.IsAssignableFrom(Me.GetType()) Then Return False
             Return True
         End Function
@@ -432,7 +432,7 @@ Partial Friend NotInheritable Class P3D
         Public Sub New(ByVal ParentChunk As Chunk, ByVal Identifier As _Identifier)
             Me.ParentChunk = ParentChunk
             Tag = Nothing
-            Identifier2 = Identifier
+            Me.Identifier = Identifier
         End Sub
 
         Public Sub WriteChildren(ByVal Stream As IO.Stream)
@@ -454,7 +454,7 @@ Partial Friend NotInheritable Class P3D
             Dim ChunkEnd, HeaderEnd As Long
             Dim ChunkLength, HeaderLength As UInt32
             Dim ChunkStart As Long = Stream.Position
-            Writer.Write(CUInt(Identifier2))
+            Writer.Write(CUInt(Identifier))
             ' Reserves the place of the two length fields. They are only known after the header
             ' and children are written and are back-filled below.
             Writer.BaseStream.Pad(8)

@@ -814,7 +814,7 @@ Partial NotInheritable Class P3D
                     Case GetType(P3D.UVListChunk)
                     Case Else
                         'Also remove chunks with some specific identifiers
-                        Select Case Children(i).Identifier2
+                        Select Case Children(i).Identifier
                             Case _Identifier.PackedNormalList, _Identifier.WeightList
                             Case Else
                                 i += 1

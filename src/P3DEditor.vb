@@ -27,9 +27,9 @@ Friend Class P3DEditor
 
 		' Example: an unnamed chunk whose identifier is 31 and has no type name shows as "(Data
 		' (0x1F))". Hex gives uppercase digits without padding.
-		Dim TypeName As String = GetChunkTypeName(Chunk.Identifier2)
+		Dim TypeName As String = GetChunkTypeName(Chunk.Identifier)
 		If TypeName Is Nothing Then TypeName = "Data"
-		TypeName &= " (0x" & Hex(Chunk.Identifier2) & ")"
+		TypeName &= " (0x" & Hex(Chunk.Identifier) & ")"
 
 		If Not ChunkName Is Nothing Then
 			Return """" & ChunkName & """ (" & TypeName & ")"
@@ -198,7 +198,7 @@ Friend Class P3DEditor
 		Dim Chunk As Chunk = Nothing
 		If Not Node Is Nothing Then
 			Chunk = Node.Tag
-			UI = GetUI(Chunk.Identifier2)
+			UI = GetUI(Chunk.Identifier)
 		End If
 
 		' A panel is reused when its type matches. Otherwise it is disposed and replaced.
@@ -467,12 +467,12 @@ Friend Class P3DEditor
 		End While
 	End Sub
 	Private Sub ThisTypeToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ThisTypeToolStripMenuItem.Click
-		Dim ChunkType As Chunk._Identifier = CType(TreeView1.SelectedNode.Tag, Chunk).Identifier2
+		Dim ChunkType As Chunk._Identifier = CType(TreeView1.SelectedNode.Tag, Chunk).Identifier
 		Dim ParentNode As TreeNode = TreeView1.SelectedNode.Parent
 		Dim Index As Integer = 0
 		While Index < ParentNode.Nodes.Count
 			Dim Chunk As Chunk = ParentNode.Nodes(Index).Tag
-			If Chunk.Identifier2 = ChunkType Then
+			If Chunk.Identifier = ChunkType Then
 				RemoveChunk(ParentNode.Nodes(Index))
 			Else
 				Index += 1
@@ -480,12 +480,12 @@ Friend Class P3DEditor
 		End While
 	End Sub
 	Private Sub OtherTypesToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OtherTypesToolStripMenuItem.Click
-		Dim ChunkType As Chunk._Identifier = CType(TreeView1.SelectedNode.Tag, Chunk).Identifier2
+		Dim ChunkType As Chunk._Identifier = CType(TreeView1.SelectedNode.Tag, Chunk).Identifier
 		Dim ParentNode As TreeNode = TreeView1.SelectedNode.Parent
 		Dim Index As Integer = 0
 		While Index < ParentNode.Nodes.Count
 			Dim Chunk As Chunk = ParentNode.Nodes(Index).Tag
-			If Chunk.Identifier2 <> ChunkType Then
+			If Chunk.Identifier <> ChunkType Then
 				RemoveChunk(ParentNode.Nodes(Index))
 			Else
 				Index += 1

@@ -18,7 +18,7 @@ Public Class P3DModelTests
         For Each Identifier As Chunk._Identifier In [Enum].GetValues(GetType(Chunk._Identifier))
             Dim Created As Chunk = P3D.CreateChunk(Nothing, Identifier)
             Assert.Same(P3D.GetChunkType(Identifier), Created.GetType)
-            Assert.Equal(Identifier, Created.Identifier2)
+            Assert.Equal(Identifier, Created.Identifier)
         Next
     End Sub
 
@@ -51,7 +51,7 @@ Public Class P3DModelTests
         Dim Loaded As P3D.Chunk = LoadBytes(Bytes)
 
         Dim Failed = Assert.IsType(Of ErrorChunk)(Loaded.Children(0))
-        Assert.Equal(Chunk._Identifier.PhysicsVector, Failed.Identifier2)
+        Assert.Equal(Chunk._Identifier.PhysicsVector, Failed.Identifier)
         Assert.NotNull(Failed.Exception)
         Assert.Equal(New Byte() {1, 2, 3, 4, 5, 6, 7, 8}, Failed.Data)
         Assert.Equal(New Byte() {9}, Assert.IsType(Of WorldInfoChunk)(Loaded.Children(1)).Data)

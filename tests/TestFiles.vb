@@ -77,7 +77,7 @@ Friend Module TestFiles
     ''' </summary>
     Sub AssertSameTree(ByVal Expected As P3D.Chunk, ByVal Actual As P3D.Chunk)
         Assert.Equal(Expected.GetType, Actual.GetType)
-        Assert.Equal(Expected.Identifier2, Actual.Identifier2)
+        Assert.Equal(Expected.Identifier, Actual.Identifier)
         Assert.Empty(Actual.Warnings)
         For Each Field In Expected.GetType.GetFields
             If Field.DeclaringType IsNot GetType(P3D.Chunk) Then
